@@ -20,6 +20,13 @@ Public Class clsEEPROM
         SUCCESS = 1
         FAILED
     End Enum
+    ''' <summary>
+    ''' Waveform module fields by index: the pulse length in milliseconds is "Time Const ms"
+    ''' (clsPulseModule.PMNEWEEFLDS.BRDTC).
+    ''' </summary>
+    Enum PulseModEEField As Short
+        ffRCtlPlsLeng = 3
+    End Enum
 
     Property CRCField As Short
         Get

@@ -194,7 +194,7 @@ NoFire:
         objPulseMod.PrepareForQST()
 
     End Sub
-    Private Sub DAQobj_UpdateUserFeedback(ByRef state As String, ByRef prg As Short) Handles DAQobj.UpdateUserFeedback
+    Private Sub DAQobj_UpdateUserFeedback(ByRef state As String, ByRef prg As Short) Handles DAQobj.UpdateUserFeedback, objPulseMod.UpdateUserFeedback
         RaiseEvent UpdateUserProgress(state, prg)
     End Sub
     Readonly Property PulseModuleType As String Implements iESDOption.PulseModuleType

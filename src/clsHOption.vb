@@ -375,6 +375,8 @@ Option Explicit On
 
     Public Sub Initialize3(ByVal InstanceName As String, ByRef AppPtr As Object)
         Try
+            ' The host's UserMsgBox answers every message from here on.
+            QST = AppPtr
             ' Main runs before any device work.
             Main()
 
