@@ -281,7 +281,7 @@ Public Class clsDAQCom
         Dim imgdata As Byte
 
         Try
-            imgdata = RegImg(addr) And Not (((1 << bitlen) - 1) << (bitstrt And 15)) ' Remove mask bits if set
+            imgdata = RegImg(addr) And Not (((1 << bitlen) - 1) << (bitstrt And 7)) ' Remove mask bits if set
             val_Renamed = val_Renamed And ((1 << bitlen) - 1)                      ' And data to range and write to register
             RegImg(addr) = imgdata Or (val_Renamed << (bitstrt And 7))
             SetSerRegByte(addr, RegImg(addr))

@@ -291,7 +291,9 @@ Friend Class frmDiag
         grdEEPROM.DataSource = EEPROMS(cmbEEPROM.SelectedIndex).EETable.DefaultView
     End Sub
 
-    Private Sub CurrentCellDirtyStateChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    ' A click on a check box cell comes here too, since Mono's grid raises no
+    ' CurrentCellDirtyStateChanged for it.
+    Private Sub CurrentCellDirtyStateChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles grdCtlReg.CellContentClick, grdAuxilary.CellContentClick, grdRelays.CellContentClick
         Dim dg As DataGridView
         dg = CType(sender, DataGridView)
 

@@ -86,7 +86,7 @@ Public MustInherit Class BoxTest
 
     ''' <summary>The DAC values loaded since the log was last cleared.</summary>
     Protected Function DacLoads() As List(Of String)
-        Return Box.Log.Where(Function(l) l.StartsWith("DAC")).Select(Function(l) l.Substring(4)).ToList()
+        Return Box.Log.Where(Function(l) l.StartsWith("DAC")).Select(Function(l) l.Substring(6)).ToList()
     End Function
 
     ''' <summary>How many pulses were fired: relay 7 (bit 6) went on.</summary>
@@ -116,3 +116,48 @@ Public MustInherit Class BoxTest
         Directory.Delete(Folder, True)
     End Sub
 End Class
+
+''' <summary>Works the plug-in's windows as a user does: keys, and answers to its dialogs.</summary>
+Public Module UserActions
+    Public Sub PressKey(ByVal target As Control, ByVal key As Keys)
+        Dim onKeyUp = GetType(Control).GetMethod("OnKeyUp", BindingFlags.NonPublic Or BindingFlags.Instance)
+        onKeyUp.Invoke(target, {New KeyEventArgs(key)})
+    End Sub
+
+    ''' <summary>A click with the mouse, where PerformClick is not to be had.</summary>
+    Public Sub ClickOn(ByVal target As Control)
+        Dim onClick = GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance)
+        onClick.Invoke(target, {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>A click on a grid cell's content, such as its check box.</summary>
+    Public Sub ClickOnCell(ByVal grid As DataGridView, ByVal row As Integer, ByVal column As Integer)
+        grid.CurrentCell = grid.Rows(row).Cells(column)
+        Dim onCellContentClick = GetType(DataGridView).GetMethod("OnCellContentClick", BindingFlags.NonPublic Or BindingFlags.Instance)
+        onCellContentClick.Invoke(grid, {New DataGridViewCellEventArgs(column, row)})
+    End Sub
+
+    Public Sub TypeEnter(ByVal box As Control, ByVal text As String)
+        box.Text = text
+        Dim onKeyPress = GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance)
+        onKeyPress.Invoke(box, {New KeyPressEventArgs(ChrW(13))})
+    End Sub
+
+    ''' <summary>
+    ''' Calls answer with each dialog that opens over owner while action runs, until it is closed.
+    ''' </summary>
+    Public Sub WithDialogs(ByVal owner As Form, ByVal answer As Action(Of Form), ByVal action As Action)
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick,
+            Sub()
+                Dim dialog = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible AndAlso f IsNot owner)
+                If dialog IsNot Nothing Then answer(dialog)
+            End Sub
+        timer.Start()
+        Try
+            action()
+        Finally
+            timer.Dispose()
+        End Try
+    End Sub
+End Module

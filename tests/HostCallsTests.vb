@@ -105,7 +105,7 @@ Public Class HostCallsTests
         Start()
         SetFirePulse(45)
 
-        Assert.Equal({"0xB800", "0x8000"}, DacLoads())
+        Assert.Equal({"B800", "8000"}, DacLoads())
         Assert.Equal(1, Pulses())
         Assert.Equal(0, Box.Relays)
     End Sub
