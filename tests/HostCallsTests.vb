@@ -54,6 +54,22 @@ Public Class HostCallsTests
     End Sub
 
     <Fact>
+    Public Sub Initialize3_WithoutAppPtr_AsksThroughMsgBox()
+        File.Delete(Path.Combine(Folder, "pulse.eeprom"))
+        HOption = New EPS100Lib.clsHOption
+        Dim titles As New List(Of String)
+        WithDialogs(Nothing,
+            Sub(dialog)
+                titles.Add(dialog.Text)
+                dialog.Close()
+            End Sub,
+            Sub() HOption.Initialize3("*", Nothing))
+
+        Assert.Equal({"EPS100Lib"}, titles)
+        Assert.Empty(Host.Prompts)
+    End Sub
+
+    <Fact>
     Public Sub DetectAllNew_ListsOnlySupportedCardsFromIndexOne()
         Environment.SetEnvironmentVariable("EPS100SIM_CARDS", "Dev1=PCI-6503;Dev2=PCI-6221;Dev3=PC-DIO24PNP")
         Dim cards() As String = Nothing
@@ -76,6 +92,8 @@ Public Class HostCallsTests
     <Fact>
     Public Sub CheckHealth_FindsPowerLoss_RecoverInitializesAgain()
         Start()
+        HOption.ShowUserMenu()
+        HOption.ShowDiagnostics()
         Dim description As String = ""
         Assert.Equal(0, HOption.CheckHealth(description, 1))
 
@@ -84,6 +102,7 @@ Public Class HostCallsTests
         Assert.Equal("Power loss has been detected", description)
         Assert.Equal({"SuspendFlag=True"}, Host.Events)
         Assert.Equal(4, HOption.Status)
+        Assert.Empty(Application.OpenForms)
 
         PowerOff(False)
         Assert.Equal(0, HOption.Recover(description))
