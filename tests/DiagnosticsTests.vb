@@ -2,12 +2,6 @@
 Public Class DiagnosticsTests
     Inherits BoxTest
 
-    Private Function OpenDiagnostics() As Form
-        Start()
-        HOption.ShowDiagnostics()
-        Return OpenForm("frmDiag")
-    End Function
-
     <Fact>
     Public Sub ModuleEeprom_EditWriteReadAndCopy()
         Dim diag = OpenDiagnostics()

@@ -63,6 +63,13 @@ Public MustInherit Class BoxTest
         Box.Log.Clear()
     End Sub
 
+    ''' <summary>Starts and opens the diagnostics window as the host's ShowDiagnostics does.</summary>
+    Protected Function OpenDiagnostics() As Form
+        Start()
+        HOption.ShowDiagnostics()
+        Return OpenForm("frmDiag")
+    End Function
+
     Protected Sub PowerOff(ByVal off As Boolean)
         If off Then File.WriteAllText(Path.Combine(Folder, "power.off"), "") Else File.Delete(Path.Combine(Folder, "power.off"))
     End Sub

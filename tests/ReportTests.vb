@@ -2,12 +2,6 @@
 Public Class ReportTests
     Inherits BoxTest
 
-    Private Function OpenDiagnostics() As Form
-        Start()
-        HOption.ShowDiagnostics()
-        Return OpenForm("frmDiag")
-    End Function
-
     Private Shared Sub ClickMenu(ByVal diag As Form, ByVal name As String)
         CType(Find(diag, "MainMenu1"), MenuStrip).Items(name).PerformClick()
     End Sub
