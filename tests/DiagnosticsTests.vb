@@ -32,7 +32,7 @@ Public Class DiagnosticsTests
         HOption.Hardware().ptrPulseMod.PulseModEE.EESetField(clsPulseModule.PMNEWEEFLDS.HighPosSlp, "2")
 
         TypeEnter(Find(diag, "txtVoltage"), "45")
-        CType(Find(diag, "chkApplyWaveformCal"), CheckBox).Checked = True
+        ClickOn(Find(diag, "chkApplyWaveformCal"))
         TypeEnter(Find(diag, "txtRawAmp"), "A000")
 
         Assert.Equal({"B800", "9C00", "A000"}, DacLoads())
