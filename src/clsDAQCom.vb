@@ -151,7 +151,7 @@ Public Class clsDAQCom
         Dim wrt As Byte
         Dim ok As Boolean
 
-        ok = True
+        ok = False
         Try
             Do
                 ' Zero is written on port0 with all control lines low. A match on port2 shows the

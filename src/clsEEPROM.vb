@@ -146,7 +146,7 @@ Public Class clsEEPROM
                 bctr = bctr + 8
             Next i
         Catch ex As Exception
-            ExceptionHandler(ex, "EESend", ErrModID)
+            ExceptionHandler(ex, ErrModID, "EESend")
         End Try
     End Sub
     ''' <summary>
@@ -243,7 +243,6 @@ Public Class clsEEPROM
                 valid = True
             End If
         End If
-        valid = True
         If valid Then
             _Initialized = EEINIT.SUCCESS
         Else
@@ -288,13 +287,14 @@ Public Class clsEEPROM
             'Outside check of Length at 8 characters and add array value
             '------------------------------------------------------------
             If IsNumeric(EETable.Rows(Flds)(1)) Then
-                EETable.Rows(Flds)(1) = Left(Str(EETable.Rows(Flds)(1)), 8)
+                EETable.Rows(Flds)(1) = Left(LTrim(Str(EETable.Rows(Flds)(1))), 8)
             End If
 
             '-------------------
-            'calculate CRC using all values except CRC field
+            'calculate CRC using all values except CRC field, as EESend stores them: the
+            'first 8 characters
             If Flds <> CRCField Then
-                DataString &= EETable.Rows(Flds)(1).ToString
+                DataString &= Left(EETable.Rows(Flds)(1).ToString, 8)
             End If
         Next
 

@@ -158,6 +158,7 @@ NoFire:
         End If
         objEPS = Nothing
 
+        If DAQobj IsNot Nothing Then DAQobj.Terminate()
         DAQobj = Nothing
     End Sub
     Public Sub New()

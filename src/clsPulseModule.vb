@@ -360,7 +360,8 @@ Public Class clsPulseModule
    End Sub
 
    Public Sub Sweep(ByVal Strt As Single, ByVal Stp As Single, ByVal Inc As Single, ByVal Iter As Integer)
-      Dim CurntTarget As Single
+      ' Decimal, so that increments such as 0.1 add up exactly and the stop value is fired too.
+      Dim CurntTarget As Decimal
 
       'Sweeps from Strt volts to Stp volts in Inc volt increments firing Iter times
 

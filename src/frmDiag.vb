@@ -115,9 +115,12 @@ Friend Class frmDiag
 
         'prompt user for amplitude at 5 volt
         s = InputBox("Enter the output voltage at F000.")
-        amp5 = CSng(s)
         DeviceObj.EPS.DAQobj.VoltageDAC = 32768
+        ' A cancelled prompt (empty answer) ends the calibration and stores nothing.
+        If s = "" Then Exit Sub
+        amp5 = CSng(s)
         s = InputBox("Enter the output voltage at 8000.")
+        If s = "" Then Exit Sub
         amp0 = CSng(s)
         DeviceObj.EPS.EpsEE.EESetField(4, CStr(amp0))
         DeviceObj.EPS.EpsEE.EESetField(5, CStr(amp5))
@@ -310,9 +313,10 @@ Friend Class frmDiag
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnToggleRPlus.Click
-        btnToggleRPlus.Enabled = False
         Dim rplusdelay As Integer = CInt(DeviceObj.PulseModEE.EEGetField(clsEEPROM.PulseModEEField.ffRCtlPlsLeng))
         Dim iters As Long = CLng(txtFireIter.Text)
+        ' Disabled only once both values are read, so a bad one leaves the button usable.
+        btnToggleRPlus.Enabled = False
         Dim halfcycles As Long
         Dim progtime As Single
         progtime = 1000 'milliseconds

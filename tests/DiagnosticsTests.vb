@@ -14,16 +14,32 @@ Public Class DiagnosticsTests
         grid.EndEdit()
         Find(diag, "btnEEWrite").PerformClick()
         Dim image As String = Text.Encoding.ASCII.GetString(Box.EEPROM("pulse"))
-        Assert.Equal(" 777    ", image.Substring(16, 8))
+        Assert.Equal("777     ", image.Substring(16, 8))
         Assert.Equal(table.Rows(4)(1).ToString().PadRight(8), image.Substring(32, 8))
         Assert.NotEqual(" 2131   ", image.Substring(32, 8))
 
         Find(diag, "btnEERead").PerformClick()
-        Assert.Equal(" 777    ", table.Rows(2)(2))
+        Assert.Equal("777     ", table.Rows(2)(2))
 
         table.Rows(2)(1) = "555"
         Find(diag, "btnCopy").PerformClick()
-        Assert.Equal(" 777    ", table.Rows(2)(1))
+        Assert.Equal("777     ", table.Rows(2)(1))
+    End Sub
+
+    <Fact>
+    Public Sub MainEeprom_KeepsEightDigits_RewritingWhatWasReadKeepsTheCrc()
+        Dim diag = OpenDiagnostics()
+        Dim table As DataTable = HOption.Hardware().ptrEPS.EpsEE.EETable
+        table.Rows(1)(1) = "A-A-LONGREV"
+        table.Rows(2)(1) = "12345678"
+        Find(diag, "btnEEWrite").PerformClick()
+        Find(diag, "btnEERead").PerformClick()
+        Assert.Equal("12345678", table.Rows(2)(2))
+        Dim crc As String = Text.Encoding.ASCII.GetString(Box.EEPROM("main")).Substring(48, 8)
+
+        Find(diag, "btnCopy").PerformClick()
+        Find(diag, "btnEEWrite").PerformClick()
+        Assert.Equal(crc, Text.Encoding.ASCII.GetString(Box.EEPROM("main")).Substring(48, 8))
     End Sub
 
     <Fact>
@@ -49,6 +65,13 @@ Public Class DiagnosticsTests
 
         Assert.Equal({"8000", "813F", "827D"}, DacLoads())
         Assert.Equal(6, Pulses())
+
+        Box.Log.Clear()
+        Find(diag, "txtTo").Text = "1"
+        Find(diag, "txtInc").Text = "0.1"
+        Find(diag, "btnSweep").PerformClick()
+        Assert.Equal(11, DacLoads().Count)
+        Assert.Equal("813F", DacLoads().Last())
     End Sub
 
     <Fact>
@@ -71,6 +94,8 @@ Public Class DiagnosticsTests
     <Fact>
     Public Sub ToggleRPlus_PressesAndReleasesEachTime()
         Dim diag = OpenDiagnostics()
+        Find(diag, "txtFireIter").Text = ""
+        Assert.ThrowsAny(Of Exception)(Sub() Find(diag, "btnToggleRPlus").PerformClick())
         Find(diag, "txtFireIter").Text = "3"
         Find(diag, "btnToggleRPlus").PerformClick()
 
@@ -90,8 +115,15 @@ Public Class DiagnosticsTests
     End Sub
 
     <Fact>
-    Public Sub Calibrate_StoresBothPromptsInU8AndUf()
+    Public Sub Calibrate_StoresBothPromptsInU8AndUf_CancelStoresNothing()
         Dim diag = OpenDiagnostics()
+        Dim mainEE = HOption.Hardware().ptrEPS.EpsEE
+        WithDialogs(diag, Sub(dialog) CType(dialog.CancelButton, Button).PerformClick(),
+            Sub() Find(diag, "cmdCalibrate").PerformClick())
+        Assert.Equal({"F000", "8000"}, DacLoads())
+        Assert.Equal("0", mainEE.EEGetField(clsEPS.EPSEEFLDS.BRDU8))
+
+        Box.Log.Clear()
         Dim answers As New Queue(Of String)({"88.5", "0.5"})
         WithDialogs(diag,
             Sub(dialog)
@@ -101,7 +133,6 @@ Public Class DiagnosticsTests
             End Sub,
             Sub() Find(diag, "cmdCalibrate").PerformClick())
 
-        Dim mainEE = HOption.Hardware().ptrEPS.EpsEE
         Assert.Equal("0.5", mainEE.EEGetField(clsEPS.EPSEEFLDS.BRDU8))
         Assert.Equal("88.5", mainEE.EEGetField(clsEPS.EPSEEFLDS.BRDUF))
         Assert.Equal({"F000", "8000"}, DacLoads())
