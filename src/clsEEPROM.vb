@@ -105,21 +105,21 @@ Public Class clsEEPROM
 
                 ' Write-enable goes in its own chip-select cycle before every field, as serial
                 ' EEPROMs clear the enable latch after each write.
-                DAQobj.SetRegBits(0, CS, 1, 1)
+                DAQobj.SetRegBits(clsDAQCom.REGADDR.REGCTL, CS, 1, 1)
                 DAQobj.SerialWrite(SI, 8, EEOPCODES.EEWREN)
 
-                DAQobj.SetRegBits(0, CS, 1, 0)
+                DAQobj.SetRegBits(clsDAQCom.REGADDR.REGCTL, CS, 1, 0)
                 j = 0
 
 
-                DAQobj.SetRegBits(0, CS, 1, 1)
+                DAQobj.SetRegBits(clsDAQCom.REGADDR.REGCTL, CS, 1, 1)
                 ' bctr counts bytes already sent. From byte 256 on, opcode 10 is used with only
                 ' the low 8 address bits, e.g. byte 264 goes out as address 8.
-                If (bctr <= 255) Then
+                If (bctr < EEDEPTH) Then
                     DAQobj.SerialWrite(SI, 8, EEOPCODES.EEWRITE)
                 Else
                     addr = addr And 255
-                    DAQobj.SerialWrite(SI, 8, 10) ' EEWRHIADDR = 0x0A;
+                    DAQobj.SerialWrite(SI, 8, EEOPCODES.EEWRHIADDR)
                 End If
 
                 DAQobj.SerialWrite(SI, 8, addr) 'SI set to 8 bits
@@ -129,21 +129,21 @@ Public Class clsEEPROM
 
                 ' Every field takes exactly 8 bytes: shorter text is padded with spaces and longer
                 ' text is cut to its first 8 characters.
-                For j = 1 To 8
+                For j = 1 To EEFIELDWIDTH
                     If j <= Len(str) Then
                         DAQobj.SerialWrite(SI, 8, Bytes(j - 1))
                     Else
-                        DAQobj.SerialWrite(SI, 8, 32) 'send blank spaces if not enough- clean FIFO
+                        DAQobj.SerialWrite(SI, 8, FILLERCHAR) 'send blank spaces if not enough- clean FIFO
                     End If
                 Next j
-                DAQobj.SetRegBits(0, CS, 1, 0)
+                DAQobj.SetRegBits(clsDAQCom.REGADDR.REGCTL, CS, 1, 0)
                 ' Let the write cycle finish after chip select drops, before the next
                 ' write-enable.
                 GtimerWait(10)  'needs this delay to complete
 
                 ' Field i starts at byte i*8, e.g. field 3 at address 24.
-                addr = addr + 8 'Address is at 8 
-                bctr = bctr + 8
+                addr = addr + EEFIELDWIDTH
+                bctr = bctr + EEFIELDWIDTH
             Next i
         Catch ex As Exception
             ExceptionHandler(ex, ErrModID, "EESend")
@@ -166,7 +166,7 @@ Public Class clsEEPROM
             Dim xd(16) As Short
             ' One read command from address 0, then bytes are clocked out in order. Row order must
             ' therefore match the order EESend wrote.
-            DAQobj.SetRegBits(0, CS, 1, 1)
+            DAQobj.SetRegBits(clsDAQCom.REGADDR.REGCTL, CS, 1, 1)
 
             DAQobj.SerialWrite(SI, 8, EEOPCODES.EEREAD)
 
@@ -176,13 +176,13 @@ Public Class clsEEPROM
             k = 0
             For i = 0 To addrMax
                 EETable.Rows(i)(2) = ""
-                For j = 0 To 7
+                For j = 0 To EEFIELDWIDTH - 1
                     ' Raw bytes are kept with any padding; EEGetReadField trims them.
                     EETable.Rows(i)(2) = EETable.Rows(i)(2).ToString & Chr(DAQobj.SerialRead(SO, 8))
                 Next j
 
             Next i 'loop back to fill constants
-            DAQobj.SetRegBits(0, CS, 1, 0)
+            DAQobj.SetRegBits(clsDAQCom.REGADDR.REGCTL, CS, 1, 0)
 
         Catch ex As Exception
             ExceptionHandler(ex, ErrModID, "EEReceive")
@@ -236,7 +236,7 @@ Public Class clsEEPROM
 
             ' Padded to 8 characters to match the space-filled field that EESend stores.
             CalCrcString = Str(Crc)
-            While Len(CalCrcString) < 8
+            While Len(CalCrcString) < EEFIELDWIDTH
                 CalCrcString &= " "
             End While
             If ReadCRCString = CalCrcString Then
@@ -287,14 +287,14 @@ Public Class clsEEPROM
             'Outside check of Length at 8 characters and add array value
             '------------------------------------------------------------
             If IsNumeric(EETable.Rows(Flds)(1)) Then
-                EETable.Rows(Flds)(1) = Left(LTrim(Str(EETable.Rows(Flds)(1))), 8)
+                EETable.Rows(Flds)(1) = Left(LTrim(Str(EETable.Rows(Flds)(1))), EEFIELDWIDTH)
             End If
 
             '-------------------
             'calculate CRC using all values except CRC field, as EESend stores them: the
             'first 8 characters
             If Flds <> CRCField Then
-                DataString &= Left(EETable.Rows(Flds)(1).ToString, 8)
+                DataString &= Left(EETable.Rows(Flds)(1).ToString, EEFIELDWIDTH)
             End If
         Next
 

@@ -70,7 +70,7 @@ Public Class clsEPS
         Set(ByVal Value As Byte)
             ' Relay indices are 1-based and map to bit RelIdx-1 of serial register 1. Auxilary
             ' indices are 0-based bits of register 2. Both caches hold indices 0..8.
-            DAQobj.SetSerRegBits(1, RelIdx - 1, 1, Value)
+            DAQobj.SetSerRegBits(clsDAQCom.REGADDR.REGRLEN, RelIdx - 1, 1, Value)
             mvarRelays(RelIdx) = Value
         End Set
     End Property
@@ -79,7 +79,7 @@ Public Class clsEPS
             Return mvarAuxilaries(AuxIdx)
         End Get
         Set(ByVal Value As Byte)
-            DAQobj.SetSerRegBits(2, AuxIdx, 1, Value)
+            DAQobj.SetSerRegBits(clsDAQCom.REGADDR.REGAC, AuxIdx, 1, Value)
             mvarAuxilaries(AuxIdx) = Value
         End Set
     End Property
@@ -121,8 +121,8 @@ Public Class clsEPS
 
             ' Needs EpsEE set up first, since the setter reads the scaling fields.
             Voltage = 0
-            DAQobj.SetSerRegBits(2, 6, 1, 1)    ' Configure:
-            DAQobj.SetSerRegBits(2, 0, 1, 0)    'Chip Disable
+            DAQobj.SetSerRegBits(clsDAQCom.REGADDR.REGAC, clsDAQCom.ACREG.AC7, 1, 1)    ' Configure:
+            DAQobj.SetSerRegBits(clsDAQCom.REGADDR.REGAC, clsDAQCom.ACREG.AC1, 1, 0)    'Chip Disable
 
         Catch ex As Exception
             ExceptionHandler(ex, ErrModID, "Initialize")
@@ -131,9 +131,9 @@ Public Class clsEPS
     End Sub
     Public Sub Terminate()
         Voltage = 0 'a good practice
-        DAQobj.SetRegBits(0, 7, 1, 0)   'no alternate enab
-        DAQobj.SetSerRegBits(2, 6, 1, 0)    'Master ("MAIN") enable= 0
-        DAQobj.SetSerRegBits(2, 0, 1, 0) 'Disable
+        DAQobj.SetRegBits(clsDAQCom.REGADDR.REGCTL, clsDAQCom.CTLREG.RLEN, 1, 0)   'no alternate enab
+        DAQobj.SetSerRegBits(clsDAQCom.REGADDR.REGAC, clsDAQCom.ACREG.AC7, 1, 0)    'Master ("MAIN") enable= 0
+        DAQobj.SetSerRegBits(clsDAQCom.REGADDR.REGAC, clsDAQCom.ACREG.AC1, 1, 0) 'Disable
         ' Any later Voltage, Relay or Auxilary write needs Initialize to run again.
         DAQobj = Nothing
     End Sub

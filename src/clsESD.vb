@@ -181,7 +181,7 @@ NoFire:
         If objPulseMod.AllowCheckEEPROM Then
             objPulseMod.PulseModEE.EEReceive()
         End If
-        If objPulseMod.PulseModEE.EEGetReadField(0) <> objPulseMod.PulseModEE.EEGetField(0) Then
+        If objPulseMod.PulseModEE.EEGetReadField(clsPulseModule.PMDEFEEFLDS.BRDID) <> objPulseMod.PulseModEE.EEGetField(clsPulseModule.PMDEFEEFLDS.BRDID) Then
             Return False
         Else
             Return True

@@ -205,7 +205,7 @@ Public Class clsPulseModule
             PulseModEE.EEReceive()
 
             'First field is body constant
-            PulseModuleType = PulseModEE.EEGetReadField(0)
+            PulseModuleType = PulseModEE.EEGetReadField(PMDEFEEFLDS.BRDID)
 
             Select Case PulseModuleType
 
@@ -273,7 +273,7 @@ Public Class clsPulseModule
             .AddItem("CRC", "0")
             .AddItem("Res Offset", "0")
             .DAQobj = EPS.DAQobj
-            .CRCField = 4
+            .CRCField = PMDEFEEFLDS.BRDCRC
          End With
 
       Catch ex As Exception
@@ -305,7 +305,7 @@ Public Class clsPulseModule
             .AddItem("HighNeg Offset", "0")
             .AddItem("HighNeg Slope", "1")
             .DAQobj = EPS.DAQobj
-            .CRCField = 4
+            .CRCField = PMNEWEEFLDS.BRDCRC
          End With
 
       Catch ex As Exception
@@ -348,8 +348,7 @@ Public Class clsPulseModule
             .AddItem("Reserved", "0")
             .AddItem("Time Const mS", "10")
             .AddItem("CRC", "0")
-            ' Equals PMOLDEEFLDS.BRDCRC.
-            .CRCField = 25
+            .CRCField = PMOLDEEFLDS.BRDCRC
             .DAQobj = EPS.DAQobj
          End With
 
@@ -403,7 +402,7 @@ Public Class clsPulseModule
 
             Case "EPS-DCDM" 'A newer Dual Cycle Divider Module
                'Check EEPROM to determine whether this is CDM or DCDM Board
-               If Asc(Left(PulseModEE.EEGetReadField(1), 1)) >= Asc("C") Then
+               If Asc(Left(PulseModEE.EEGetReadField(PMNEWEEFLDS.BRDREV), 1)) >= Asc("C") Then
                   'This board is a DCDM
                   'These settings are obtained from Quick Start Tool
                   GtimerWait(500) 'Pause here for the EPS to charge up the superconductor.
@@ -463,7 +462,7 @@ Public Class clsPulseModule
 
       Try
          'Enables the EPS Pass Transistors in preparation for firing of pulse
-         EPS.DAQobj.SetRegBits(0, 7, 1, 1)
+         EPS.DAQobj.SetRegBits(clsDAQCom.REGADDR.REGCTL, clsDAQCom.CTLREG.RLEN, 1, 1)
 
          'Prepares the Pulse Module for firing
          Select Case PulseModuleType
@@ -480,7 +479,7 @@ Public Class clsPulseModule
 
             Case "EPS-DCDM" 'This is the Dual Capacitor Divider Module
                'Check EEPROM to determine whether this is CDM or DCDM Board
-               If Asc(Left(PulseModEE.EEGetReadField(1), 1)) >= Asc("C") Then
+               If Asc(Left(PulseModEE.EEGetReadField(PMNEWEEFLDS.BRDREV), 1)) >= Asc("C") Then
                   EPS(2) = 1
                   GtimerWait(5)
                   EPS(4) = 0
@@ -556,7 +555,7 @@ Public Class clsPulseModule
                Case "EPS-DCDM"
                   'This is an DCDM Board
                   'Determine whether this is CDM or DCDM Board
-                  If Asc(Left(PulseModEE.EEGetReadField(1), 1)) >= Asc("C") Then
+                  If Asc(Left(PulseModEE.EEGetReadField(PMNEWEEFLDS.BRDREV), 1)) >= Asc("C") Then
                      EPS(6) = 0
                      GtimerWait(5)
                      'Wait for the length of the pulse
@@ -611,7 +610,7 @@ Public Class clsPulseModule
             Holdover = CSng(PulseModEE.EEGetField(PMNEWEEFLDS.resoffs))
       End Select
 
-      If Holdover <> 0 Or Asc(Left(PulseModEE.EEGetReadField(1), 1)) >= Asc("C") Then
+      If Holdover <> 0 Or Asc(Left(PulseModEE.EEGetReadField(PMNEWEEFLDS.BRDREV), 1)) >= Asc("C") Then
          ResOffset = Holdover
       Else
          ResOffset = 0

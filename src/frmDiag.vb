@@ -81,12 +81,12 @@ Friend Class frmDiag
     End Sub
 
     Private Sub btnReadStatusReg_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnReadStatusReg.Click
-        lblStatusReg.Text = CStr(DeviceObj.EPS.DAQobj.GetRegByte(3))
+        lblStatusReg.Text = CStr(DeviceObj.EPS.DAQobj.GetRegByte(clsDAQCom.REGADDR.REGSTAT))
     End Sub
 
     Private Sub clrDAC_Click()
         Dim temp As Integer
-        temp = Integer.Parse(DeviceObj.EPS.EpsEE.EEGetField(3))
+        temp = Integer.Parse(DeviceObj.EPS.EpsEE.EEGetField(clsEPS.EPSEEFLDS.BRDVSTEPS))
         DeviceObj.EPS.DAQobj.VoltageDAC = CInt(temp / 2)
     End Sub
 
@@ -109,21 +109,20 @@ Friend Class frmDiag
         Dim amp0 As Single
         Dim s As String
 
-        ' 61440 is 0xF000 and 32768 is 0x8000, matching the two prompts. Field 4 gets the reading
-        ' at 8000 and field 5 the reading at F000.
-        DeviceObj.EPS.DAQobj.VoltageDAC = 61440
+        ' U8 gets the reading at 8000 and Uf the reading at F000.
+        DeviceObj.EPS.DAQobj.VoltageDAC = &HF000
 
         'prompt user for amplitude at 5 volt
         s = InputBox("Enter the output voltage at F000.")
-        DeviceObj.EPS.DAQobj.VoltageDAC = 32768
+        DeviceObj.EPS.DAQobj.VoltageDAC = &H8000
         ' A cancelled prompt (empty answer) ends the calibration and stores nothing.
         If s = "" Then Exit Sub
         amp5 = CSng(s)
         s = InputBox("Enter the output voltage at 8000.")
         If s = "" Then Exit Sub
         amp0 = CSng(s)
-        DeviceObj.EPS.EpsEE.EESetField(4, CStr(amp0))
-        DeviceObj.EPS.EpsEE.EESetField(5, CStr(amp5))
+        DeviceObj.EPS.EpsEE.EESetField(clsEPS.EPSEEFLDS.BRDU8, CStr(amp0))
+        DeviceObj.EPS.EpsEE.EESetField(clsEPS.EPSEEFLDS.BRDUF, CStr(amp5))
         grdEEPROM.Refresh()
     End Sub
 
