@@ -227,7 +227,7 @@ Public Class clsDAQCom
     '******************************** Code to maintain compatability with AUTOCATOR code.
     ' Needed to accesses the validated module for registerReadWriteAddress.
 #Region "Parrallel Bus Control Access. Register Blocks"
-    Sub SetRegBits(ByRef addr As Short, ByRef bitstrt As Short, ByRef bitlen As Short, ByRef val_Renamed As Byte)
+    Sub SetRegBits(ByRef addr As Short, ByRef bitstrt As Short, ByRef bitlen As Short, ByRef value As Byte)
         Dim imgdata As Byte
 
         Try
@@ -235,8 +235,8 @@ Public Class clsDAQCom
             ' Only bit 5 is cleared and replaced, and the whole byte is then rewritten to the
             ' card.
             imgdata = RegImg(addr) And (Not (((1 << bitlen) - 1) << bitstrt)) 'clear unused bits
-            val_Renamed = val_Renamed And ((1 << bitlen) - 1)                 'validate requested bit's value
-            imgdata = imgdata Or (val_Renamed << (bitstrt And 7))            'update bit's register image
+            value = value And ((1 << bitlen) - 1)                             'validate requested bit's value
+            imgdata = imgdata Or (value << (bitstrt And 7))                  'update bit's register image
             SetRegByte(addr, imgdata)                                        'set data register to image w/changed data
         Catch ex As Exception
             ExceptionHandler(ex, ErrModID, "SetRegBits")
@@ -277,13 +277,13 @@ Public Class clsDAQCom
 
 #Region "Serial Bus Control Access. Register Blocks"
 
-    Sub SetSerRegBits(ByRef addr As Short, ByRef bitstrt As Short, ByRef bitlen As Short, ByRef val_Renamed As Byte)
+    Sub SetSerRegBits(ByRef addr As Short, ByRef bitstrt As Short, ByRef bitlen As Short, ByRef value As Byte)
         Dim imgdata As Byte
 
         Try
             imgdata = RegImg(addr) And Not (((1 << bitlen) - 1) << (bitstrt And 7)) ' Remove mask bits if set
-            val_Renamed = val_Renamed And ((1 << bitlen) - 1)                      ' And data to range and write to register
-            RegImg(addr) = imgdata Or (val_Renamed << (bitstrt And 7))
+            value = value And ((1 << bitlen) - 1)                                  ' And data to range and write to register
+            RegImg(addr) = imgdata Or (value << (bitstrt And 7))
             SetSerRegByte(addr, RegImg(addr))
         Catch ex As Exception
             ExceptionHandler(ex, ErrModID, "SetSerRegBits")

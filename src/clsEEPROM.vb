@@ -66,15 +66,15 @@ Public Class clsEEPROM
         EERDHIADDR = 11
     End Enum
 
-    Protected Shared AscB As New System.Text.ASCIIEncoding()
+    Protected Shared Ascii As New ASCIIEncoding()
     ''' <summary>
     ''' The read column starts as "-1" and stays so until EEReceive fills it.
     ''' </summary>
-    Public Sub AddItem(ByRef name As String, ByRef Default_Renamed As String)
+    Public Sub AddItem(ByRef name As String, ByRef DefaultValue As String)
         'setup a Field- add it to the Table
         '0 = Field Name, 1 = write Value, 2 = Read Value
 
-        EETable.Rows.Add(New Object() {name, Default_Renamed, "-1"})
+        EETable.Rows.Add(New Object() {name, DefaultValue, "-1"})
 
     End Sub
     ''' <summary>
@@ -125,7 +125,7 @@ Public Class clsEEPROM
                 DAQobj.SerialWrite(SI, 8, addr) 'SI set to 8 bits
 
                 str = EETable.Rows(i)(1).ToString()
-                Bytes = AscB.GetBytes(str)
+                Bytes = Ascii.GetBytes(str)
 
                 ' Every field takes exactly 8 bytes: shorter text is padded with spaces and longer
                 ' text is cut to its first 8 characters.
@@ -308,12 +308,12 @@ Public Class clsEEPROM
     ''' Set the EEPROM record field value
     ''' </summary>
 
-    Public Sub EESetField(ByRef Idx As Short, ByRef val_Renamed As String)
+    Public Sub EESetField(ByRef Idx As Short, ByRef value As String)
         Try
             If Idx > EETable.Rows.Count - 1 Then
                 Err.Raise(9, ErrModID, "Invalid EE Field Idx: " & Idx)
             End If
-            EETable.Rows(Idx)(1) = val_Renamed
+            EETable.Rows(Idx)(1) = value
         Catch ex As Exception
             ExceptionHandler(ex, ErrModID, "EESetField")
         End Try

@@ -38,18 +38,18 @@ Public Class clsEPS
         End Get
         Set(ByVal value As Single)
             ' Voltage is mapped onto the DAC from the three EEPROM values. With the defaults
-            ' Uf=65536, U8=0, UF=90: 45 gives 65536*(315/1440+0.5)=47104, 0 gives midscale 32768,
-            ' -100 gives 910, 100 gives 64626. Results are clamped to 0..65535.
-            Dim accuracy, UfScale, U8Voltage, Uf As Single
+            ' Voltage Steps=65536, U8=0, Uf=90: 45 gives 65536*(315/1440+0.5)=47104, 0 gives
+            ' midscale 32768, -100 gives 910, 100 gives 64626. Results are clamped to 0..65535.
+            Dim accuracy, UfVoltage, U8Voltage, VoltageSteps As Single
             Dim dacVal As Integer
 
-            Uf = Single.Parse(EpsEE.EEGetField(EPSEEFLDS.BRDVSTEPS))
+            VoltageSteps = Single.Parse(EpsEE.EEGetField(EPSEEFLDS.BRDVSTEPS))
             U8Voltage = Single.Parse(EpsEE.EEGetField(EPSEEFLDS.BRDU8))
-            UfScale = Single.Parse(EpsEE.EEGetField(EPSEEFLDS.BRDUF))
+            UfVoltage = Single.Parse(EpsEE.EEGetField(EPSEEFLDS.BRDUF))
 
-            accuracy = (16 * (UfScale - U8Voltage)) / (7 * Uf)
+            accuracy = (16 * (UfVoltage - U8Voltage)) / (7 * VoltageSteps)
 
-            dacVal = Uf * ((7 * (value - U8Voltage)) / (16 * (UfScale - U8Voltage)) + 0.5)
+            dacVal = VoltageSteps * ((7 * (value - U8Voltage)) / (16 * (UfVoltage - U8Voltage)) + 0.5)
             If dacVal < 0 Then
                 dacVal = 0
             End If
@@ -94,7 +94,7 @@ Public Class clsEPS
                 .AddItem("Board ID", "EPS MAIN")
                 .AddItem("Board Rev.", "A-A")
                 .AddItem("Board SN.", "001") 'numeric 3 chars
-                .AddItem("Voltage Steps", "65536") ' Uf
+                .AddItem("Voltage Steps", "65536")
                 .AddItem("U8", "0") 'Analog Device number format n.nn
                 .AddItem("Uf", "90") 'Analog Device number format n.nn
                 .AddItem("CRC", "0") 'CRC should always be last field

@@ -123,21 +123,21 @@ Public Class clsPulseModule
 #End Region
 
    Public Sub StoreParameters()
-      Dim WBmyDS As New System.Data.DataSet("SideField")
+      Dim ParamDS As New System.Data.DataSet("SideField")
 
       Try
-         WBmyDS.Tables.Add("Setting")
-         WBmyDS.Tables(0).Columns.Add("Name")
-         WBmyDS.Tables(0).Columns(0).ColumnMapping = MappingType.Attribute
-         WBmyDS.Tables(0).Columns.Add("Value")
-         WBmyDS.Tables(0).Columns(1).ColumnMapping = MappingType.Attribute
+         ParamDS.Tables.Add("Setting")
+         ParamDS.Tables(0).Columns.Add("Name")
+         ParamDS.Tables(0).Columns(0).ColumnMapping = MappingType.Attribute
+         ParamDS.Tables(0).Columns.Add("Value")
+         ParamDS.Tables(0).Columns(1).ColumnMapping = MappingType.Attribute
 
          ' Store and Restore must agree on the dataset, table and column names and on the
          ' attribute mapping, or the saved value is not found on read.
-         WBmyDS.Tables(0).Rows.Add(New Object() {"AllowCheckEEPROM", Abs(AllowCheckEEPROM)})
+         ParamDS.Tables(0).Rows.Add(New Object() {"AllowCheckEEPROM", Abs(AllowCheckEEPROM)})
 
          'Save parameter settings
-         WBmyDS.WriteXml(AppDataPath & "\EPS100Lib Parameters.xml")
+         ParamDS.WriteXml(AppDataPath & "\EPS100Lib Parameters.xml")
       Catch ex As Exception
          ExceptionHandler(ex, ErrModID, "StoreParameters")
       End Try
@@ -145,24 +145,24 @@ Public Class clsPulseModule
    End Sub
 
    Public Sub RestoreParameters()
-      Dim WBmyDS As New System.Data.DataSet("SideField")
+      Dim ParamDS As New System.Data.DataSet("SideField")
       Dim filn As String
 
       Try
-         WBmyDS.Tables.Add("Setting")
-         WBmyDS.Tables(0).Columns.Add("Name")
-         WBmyDS.Tables(0).Columns(0).ColumnMapping = MappingType.Attribute
-         WBmyDS.Tables(0).Columns.Add("Value")
-         WBmyDS.Tables(0).Columns(1).ColumnMapping = MappingType.Attribute
+         ParamDS.Tables.Add("Setting")
+         ParamDS.Tables(0).Columns.Add("Name")
+         ParamDS.Tables(0).Columns(0).ColumnMapping = MappingType.Attribute
+         ParamDS.Tables(0).Columns.Add("Value")
+         ParamDS.Tables(0).Columns(1).ColumnMapping = MappingType.Attribute
          filn = AppDataPath & "\EPS100Lib Parameters.xml"
 
          'Read parameter settings file if it exists
          If File.Exists(filn) Then
-            WBmyDS.ReadXml(filn, XmlReadMode.Auto)
-            With WBmyDS.Tables(0)
+            ParamDS.ReadXml(filn, XmlReadMode.Auto)
+            With ParamDS.Tables(0)
                ' The value changes only if Short.Parse succeeds. A missing row keeps the current
                ' value. A non-numeric value raises and leaves it as it was.
-               AllowCheckEEPROM = Abs(Short.Parse(ExtractField(WBmyDS.Tables(0), "AllowCheckEEPROM", AllowCheckEEPROM)))
+               AllowCheckEEPROM = Abs(Short.Parse(ExtractField(ParamDS.Tables(0), "AllowCheckEEPROM", AllowCheckEEPROM)))
             End With
          End If
 
@@ -188,7 +188,7 @@ Public Class clsPulseModule
    End Function
 
    Public Sub Initialize(ByRef lEPS As clsEPS)
-      Dim Done As Boolean
+      Dim Retry As Boolean
 
       Try
          EPS = lEPS
@@ -199,7 +199,7 @@ Public Class clsPulseModule
          ' then rebuilt with the matching layout and read again, so the later fields land on the
          ' right indexes.
          Do
-            Done = False
+            Retry = False
 
             'Attempt to read Pulse Module EEPROM
             PulseModEE.EEReceive()
@@ -229,18 +229,18 @@ Public Class clsPulseModule
                   mvarPresent = True
                   RaiseEvent UpdateUserFeedback("New Style '" & PulseModuleType & "' Detected", 0)
 
-               ' Retry sets Done and repeats detection. Cancel leaves Present False and the type
-               ' empty. Restore and PrepareForQST still run, and PrepareForQST then sets no bits.
+               ' Retry repeats detection. Cancel leaves Present False and the type empty. Restore
+               ' and PrepareForQST still run, and PrepareForQST then sets no bits.
                Case Else
                   mvarPresent = False
                   PulseModuleType = ""
                   If gUserMsgBox("Could not detect Waveform Module, please verify cable connection " & _
                                  "between EPS-100 and Waveform Module", MsgBoxStyle.RetryCancel, "EPS100Lib") = MsgBoxResult.Retry Then
-                     Done = True
+                     Retry = True
                   End If
             End Select
 
-         Loop While Done
+         Loop While Retry
 
          RestoreParameters()
          PrepareForQST()

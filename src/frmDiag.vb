@@ -311,7 +311,7 @@ Friend Class frmDiag
         SetESDVoltage()
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnToggleRPlus.Click
+    Private Sub btnToggleRPlus_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnToggleRPlus.Click
         Dim rplusdelay As Integer = CInt(DeviceObj.PulseModEE.EEGetField(clsEEPROM.PulseModEEField.ffRCtlPlsLeng))
         Dim iters As Long = CLng(txtFireIter.Text)
         ' Disabled only once both values are read, so a bad one leaves the button usable.
@@ -325,9 +325,9 @@ Friend Class frmDiag
         ' lasts about 2 x rplusdelay. With 0 iterations the loop never runs and nothing is
         ' divided.
         For halfcycles = 1 To iters
-            DeviceObj.EPS(clsDAQCom.REGADDR.REGCTL) = 1 ' Press play
+            DeviceObj.EPS(0) = 1 ' Press play
             System.Threading.Thread.Sleep(rplusdelay)
-            DeviceObj.EPS(clsDAQCom.REGADDR.REGCTL) = 0  ' Release play
+            DeviceObj.EPS(0) = 0  ' Release play
             System.Threading.Thread.Sleep(rplusdelay)
             ' The bar is redrawn at most about once per second. DoEvents lets the user close the
             ' form mid-loop, so the loop stops once the form is disposed.

@@ -52,12 +52,12 @@ Module modMain
 
 
             For ee As Short = 0 To colee.Count - 1
-                Dim ROweee As DataRow
-                ROweee = dset.Tables("EEPROM").Rows.Add()
-                ROweee("ID") = colee(ee).ID
+                Dim rowEEPROM As DataRow
+                rowEEPROM = dset.Tables("EEPROM").Rows.Add()
+                rowEEPROM("ID") = colee(ee).ID
                 ' The list index serves as EEPROM_ID and links each EEItem row to its EEPROM row.
-                ROweee("EEPROM_ID") = ee
-                ROweee("Report_id") = 0
+                rowEEPROM("EEPROM_ID") = ee
+                rowEEPROM("Report_id") = 0
                 Dim curtable As DataRowCollection = colee(ee).EETable.Rows
                 For row As Short = 0 To curtable.Count - 1
                     Dim rowEE As DataRow = dset.Tables("EEItem").Rows.Add()
