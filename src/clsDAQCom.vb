@@ -159,7 +159,6 @@ Public Class clsDAQCom
                 wrt = &H0
                 SetIOLines(0, wrt)
                 rec = reader.ReadSingleSamplePortByte()(0)
-                rec = rec And &HFF
 
                 If wrt <> rec Then
                     ' Only Retry repeats the test. Abort and Ignore both end it, and the result
@@ -195,7 +194,6 @@ Public Class clsDAQCom
                 wrt = &H55
                 SetIOLines(0, wrt)
                 rec = reader.ReadSingleSamplePortByte()(0)
-                rec = rec And &HFF
 
                 If wrt <> rec Then
                     msg = "Wrote: " & Hex(wrt) & " Read: " & Hex(rec) & "."
@@ -204,7 +202,6 @@ Public Class clsDAQCom
                 wrt = &HAA
                 SetIOLines(0, wrt)
                 rec = reader.ReadSingleSamplePortByte()(0)
-                rec = rec And &HFF
 
                 If wrt <> rec Then
                     msg &= " Wrote: " & Hex(wrt) & " Read: " & Hex(rec) & "."
@@ -357,7 +354,7 @@ Public Class clsDAQCom
 
                 ' Shifts the next bit into the top position and drops the sent bit. With bitlen =
                 ' 8 and data = &HA5: &H14A And &HFF = &H4A.
-                data = ((data * 2) And ((1 << bitlen) - 1)) And ((1 << bitlen) - 1)
+                data = (data * 2) And ((1 << bitlen) - 1)
             Next idx
         Catch ex As Exception
             ExceptionHandler(ex, ErrModID, "SerialWrite")
@@ -429,7 +426,6 @@ Public Class clsDAQCom
 
         Try
             If (writer Is Nothing) Or (reader Is Nothing) Then
-                ReadData = 0
                 Exit Function
             End If
 
@@ -461,7 +457,7 @@ Public Class clsDAQCom
 
     'Detect all boards via the National Instruments device manager.
     Sub DetectAll(ByRef col As String())
-        Dim i As Integer, pci6503num As Integer, product As String
+        Dim i As Integer, product As String
         Dim devs() As String
         Dim cnt As Integer = 0
 
@@ -471,7 +467,6 @@ Public Class clsDAQCom
             ' only index 0.
             ReDim col(UBound(devs) + 1)
             For i = 0 To UBound(devs)
-                pci6503num = -1
                 product = NationalInstruments.DAQmx.DaqSystem.Local.LoadDevice(devs(i)).ProductType
                 Select Case product
                     ' Devices are matched on the product type string reported by DAQmx.

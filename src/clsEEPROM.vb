@@ -87,10 +87,8 @@ Public Class clsEEPROM
         Dim addr As Short
         Dim bctr As Short
         Dim i As Short
-        Dim bChar(0 To 79) As Short
         Dim AddrMax As Short
         Dim j As Short
-        Dim bAssg(7) As Short
         Dim Bytes As Byte()
         Dim str As String
         Try
@@ -101,19 +99,15 @@ Public Class clsEEPROM
             AddrMax = EETable.Rows.Count - 1
             For i = 0 To AddrMax 'Process field by field
 
-                j = 0
-
                 ' Write-enable goes in its own chip-select cycle before every field, as serial
                 ' EEPROMs clear the enable latch after each write.
                 DAQobj.SetRegBits(clsDAQCom.REGADDR.REGCTL, CS, 1, 1)
                 DAQobj.SerialWrite(SI, 8, EEOPCODES.EEWREN)
 
                 DAQobj.SetRegBits(clsDAQCom.REGADDR.REGCTL, CS, 1, 0)
-                j = 0
-
 
                 DAQobj.SetRegBits(clsDAQCom.REGADDR.REGCTL, CS, 1, 1)
-                ' bctr counts bytes already sent. From byte 256 on, opcode 10 is used with only
+                ' bctr counts bytes already sent. From byte 256 on, EEWRHIADDR is used with only
                 ' the low 8 address bits, e.g. byte 264 goes out as address 8.
                 If (bctr < EEDEPTH) Then
                     DAQobj.SerialWrite(SI, 8, EEOPCODES.EEWRITE)
@@ -156,14 +150,10 @@ Public Class clsEEPROM
     Public Sub EEReceive()
         Dim i As Short
         Dim j As Short
-        Dim k As Short
         Dim addr As Short
         Dim addrMax As Short
         Try
-            Dim bdata(EETable.Rows.Count * 64 + 2) As Short
             addr = 0
-            k = 0
-            Dim xd(16) As Short
             ' One read command from address 0, then bytes are clocked out in order. Row order must
             ' therefore match the order EESend wrote.
             DAQobj.SetRegBits(clsDAQCom.REGADDR.REGCTL, CS, 1, 1)
@@ -173,7 +163,6 @@ Public Class clsEEPROM
             DAQobj.SerialWrite(SI, 8, addr)
 
             addrMax = EETable.Rows.Count - 1
-            k = 0
             For i = 0 To addrMax
                 EETable.Rows(i)(2) = ""
                 For j = 0 To EEFIELDWIDTH - 1

@@ -40,14 +40,12 @@ Public Class clsEPS
             ' Voltage is mapped onto the DAC from the three EEPROM values. With the defaults
             ' Voltage Steps=65536, U8=0, Uf=90: 45 gives 65536*(315/1440+0.5)=47104, 0 gives
             ' midscale 32768, -100 gives 910, 100 gives 64626. Results are clamped to 0..65535.
-            Dim accuracy, UfVoltage, U8Voltage, VoltageSteps As Single
+            Dim UfVoltage, U8Voltage, VoltageSteps As Single
             Dim dacVal As Integer
 
             VoltageSteps = Single.Parse(EpsEE.EEGetField(EPSEEFLDS.BRDVSTEPS))
             U8Voltage = Single.Parse(EpsEE.EEGetField(EPSEEFLDS.BRDU8))
             UfVoltage = Single.Parse(EpsEE.EEGetField(EPSEEFLDS.BRDUF))
-
-            accuracy = (16 * (UfVoltage - U8Voltage)) / (7 * VoltageSteps)
 
             dacVal = VoltageSteps * ((7 * (value - U8Voltage)) / (16 * (UfVoltage - U8Voltage)) + 0.5)
             If dacVal < 0 Then

@@ -1,7 +1,4 @@
-Imports NationalInstruments.DAQmx
 Imports System.IO
-Imports System.Data
-Imports Microsoft.VisualBasic
 Imports System.Math
 
 ''' <summary>

@@ -85,9 +85,7 @@ Friend Class frmDiag
     End Sub
 
     Private Sub clrDAC_Click()
-        Dim temp As Integer
-        temp = Integer.Parse(DeviceObj.EPS.EpsEE.EEGetField(clsEPS.EPSEEFLDS.BRDVSTEPS))
-        DeviceObj.EPS.DAQobj.VoltageDAC = CInt(temp / 2)
+        DeviceObj.EPS.DAQobj.VoltageDAC = CInt(Integer.Parse(DeviceObj.EPS.EpsEE.EEGetField(clsEPS.EPSEEFLDS.BRDVSTEPS)) / 2)
     End Sub
 
     Private Sub btnSweep_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnSweep.Click
@@ -129,14 +127,13 @@ Friend Class frmDiag
     Private Sub cmdTestIOSpeed_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdTestIOSpeed.Click
         Dim Timer As New Stopwatch
         Try
-            Timer.Reset()
             Timer.Start()
             ' The range 0 To N is inclusive, so N+1 reads are timed (10 gives 11). The label shows
             ' total milliseconds, not time per read. Short.Parse rejects counts above 32767.
             For i As Int16 = 0 To Short.Parse(txtFireIter.Text)
                 Me.DeviceObj.PulseModEE.EEReceive()
             Next
-            lblIOSpeed.Text = CStr(Math.Round(CDec(Timer.ElapsedMilliseconds), 1))
+            lblIOSpeed.Text = CStr(Timer.ElapsedMilliseconds)
         Catch ex As Exception
             ExceptionHandler(ex, ErrModId, "cmdTestIOSpeed")
         End Try
@@ -161,7 +158,7 @@ Friend Class frmDiag
     Private Sub frmDiag_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Try
             With DeviceObj
-                Me.chkAllowEEPromCheck.CheckState = CInt(.AllowCheckEEPROM)
+                Me.chkAllowEEPromCheck.CheckState = .AllowCheckEEPROM
 
                 EEPROMS.Clear()
                 EEPROMS.Add(DeviceObj.EPS.EpsEE)
@@ -196,10 +193,10 @@ Friend Class frmDiag
             AuxRegList.Clear()
             For i As Int16 = 0 To 7
                 ' In VB, + binds tighter than &, so the names are AC1 to AC8, not AC01.
-                AuxRegList.Rows.Add("AC" & i + 1, CInt(0))
+                AuxRegList.Rows.Add("AC" & i + 1, 0)
             Next
             For i As Int16 = 0 To 7
-                RelayRegList.Rows.Add("EN" & i + 1, CInt(0))
+                RelayRegList.Rows.Add("EN" & i + 1, 0)
             Next
 
             grdRelays.DataSource = RelayRegList.DefaultView

@@ -41,9 +41,7 @@ Friend Class frmEPS
     ''' directly, so the keys act even while the matching button is disabled.
     ''' </summary>
     Private Sub frmEPS_KeyUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
-        Dim KeyCode As System.Windows.Forms.Keys = eventArgs.KeyCode
-
-        Select Case KeyCode
+        Select Case eventArgs.KeyCode
             Case System.Windows.Forms.Keys.Escape
                 cmdAbort_Click(cmdAbort, New System.EventArgs())
             Case System.Windows.Forms.Keys.Enter

@@ -1,6 +1,5 @@
 Imports System.Environment
 Imports System.IO
-Imports FastReport
 Imports System.Reflection
 
 Module modMain
@@ -127,7 +126,7 @@ Module modMain
     Function CalcCRC(ByRef buf As String, ByRef cnt As Short, ByRef r As Integer) As Integer
         Dim bytech As Short
         Call StripCharFromString(buf, " ")
-        For i As Short = 0 To CShort(buf.Length) - 1
+        For i As Short = 0 To buf.Length - 1
             bytech = AscW(buf(i))
             For j As Short = 0 To 7
                 If (((bytech And &H1) Xor (r And &H1))) Then
