@@ -4,11 +4,11 @@ Imports Q97Shared
 Public Class clsESD
     Implements Q97Shared.iESDOption
     Dim mvarID As String
-    Dim _ESDMin As Single = -100
-    Dim _ESDMax As Single = 100
     ''' <summary>
     ''' Pulses are limited to -100..100, checked in FireSinglePulse.
     ''' </summary>
+    Dim _ESDMin As Single = -100
+    Dim _ESDMax As Single = 100
     Dim _ESDInc As Single = 0.003
 
     Const ErrModID As String = "clsESD: "
