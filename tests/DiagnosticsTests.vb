@@ -1,4 +1,4 @@
-''' <summary>Jobs 10 and 12 to 17: the diagnostics window, frmDiag, as ShowDiagnostics opens it.</summary>
+''' <summary>The diagnostics window, frmDiag, as ShowDiagnostics opens it.</summary>
 Public Class DiagnosticsTests
     Inherits BoxTest
 

@@ -1,6 +1,6 @@
 Imports Q97Shared
 
-''' <summary>Jobs 1 to 8: the host's calls on clsHOption.</summary>
+''' <summary>The host's calls on clsHOption.</summary>
 Public Class HostCallsTests
     Inherits BoxTest
 

@@ -1,4 +1,4 @@
-''' <summary>Job 11: the EEPROM report from the diagnostics window's menus.</summary>
+''' <summary>The EEPROM report from the diagnostics window's menus.</summary>
 Public Class ReportTests
     Inherits BoxTest
 

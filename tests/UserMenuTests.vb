@@ -1,4 +1,4 @@
-''' <summary>Job 9: the user menu, frmEPS, as ShowUserMenu opens it.</summary>
+''' <summary>The user menu, frmEPS, as ShowUserMenu opens it.</summary>
 Public Class UserMenuTests
     Inherits BoxTest
 
