@@ -16,7 +16,7 @@ Public Class frmPrintPreview
 
             ' Steps pagenum pages forward. With 0 the report opens on the first page.
             For ii As Short = 0 To pagenum - 1
-                oFrmPrint.RepPreview.Next()
+                RepPreview.Next()
             Next
 
             If preview Then
