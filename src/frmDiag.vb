@@ -313,7 +313,7 @@ Friend Class frmDiag
         Dim iters As Long = CLng(txtFireIter.Text)
         ' Disabled only once both values are read, so a bad one leaves the button usable.
         btnToggleRPlus.Enabled = False
-        Dim halfcycles As Long
+        Dim pass As Long
         Dim progtime As Single
         progtime = 1000 'milliseconds
         Dim d As New Stopwatch
@@ -321,7 +321,7 @@ Friend Class frmDiag
         ' Each pass presses and then releases, sleeping rplusdelay ms after each, so one pass
         ' lasts about 2 x rplusdelay. With 0 iterations the loop never runs and nothing is
         ' divided.
-        For halfcycles = 1 To iters
+        For pass = 1 To iters
             DeviceObj.EPS(0) = 1 ' Press play
             System.Threading.Thread.Sleep(rplusdelay)
             DeviceObj.EPS(0) = 0  ' Release play
@@ -330,7 +330,7 @@ Friend Class frmDiag
             ' form mid-loop, so the loop stops once the form is disposed.
             If d.ElapsedMilliseconds > progtime Then
                 ' For example, pass 3 of 10 gives 30.
-                ProgressBar1.Value = CInt(100 * CSng(halfcycles) / CSng(iters))
+                ProgressBar1.Value = CInt(100 * CSng(pass) / CSng(iters))
                 Application.DoEvents()
                 If Me.IsDisposed Then Exit For
                 d.Restart()
